@@ -93,7 +93,7 @@ Public Class SolmeVik
                 ' "ProductDetail".
                 dsdetail.Tables(0).TableName = "ProductDetail"
             Else
-                Throw New ApplicationException(imHeader + " - ssp_IndentCopyDetailXML")
+                Throw New ApplicationException(imDetail + " - ssp_IndentCopyDetailXML")
             End If
 
             Dim IStrBrAdd As New System.Text.StringBuilder
@@ -110,7 +110,7 @@ Public Class SolmeVik
                     xmlStrDoc1 = New System.Xml.XmlDocument
                     xmlStrDoc1.LoadXml(sResult)
                 Else
-                    Throw New ApplicationException(imHeader + " - ssp_GetStoreDetails4PrintOut")
+                    Throw New ApplicationException(sResult + " - ssp_GetStoreDetails4PrintOut")
                 End If
             Else
                 Throw New ApplicationException(imHeader + " - WarehouseCode is empty")
