@@ -164,7 +164,7 @@ Public Class SolmeVik
             ' only when GSTStateCode is present.
             If xmlNode.Attributes("StateName") IsNot Nothing AndAlso xmlNode.Attributes("StateName").Value <> "" Then
                 If xmlNode.Attributes("GSTStateCode") IsNot Nothing AndAlso xmlNode.Attributes("GSTStateCode").Value <> "" Then
-                    IStrBrAdd.Append("State Name       : " + xmlNode.Attributes("StateName").Value + ",Code : " + xmlNode.Attributes("State").Value + vbNewLine)
+                    IStrBrAdd.Append("State Name       : " + xmlNode.Attributes("StateName").Value + ",Code : " + xmlNode.Attributes("GSTStateCode").Value + vbNewLine)
                     IStrBrAdd.Append("Place of Supply  : " + xmlNode.Attributes("StateName").Value + vbNewLine)
                 Else
                     IStrBrAdd.Append("State Name       : " + xmlNode.Attributes("StateName").Value + vbNewLine)
@@ -252,8 +252,8 @@ Public Class SolmeVik
             Dim iRefCode As Integer = 61
             sCompName = ""
             ' The signature line uses the warehouse brand name, or the client name from setup when
-            ' the brand name is empty.
-            If xmlNode.Attributes("StoreBrandName").Value <> "" Then
+            ' the brand name is absent or empty.
+            If xmlNode.Attributes("StoreBrandName") IsNot Nothing AndAlso xmlNode.Attributes("StoreBrandName").Value <> "" Then
                 sCompName = xmlNode.Attributes("StoreBrandName").Value
             Else
                 sCompName = Shopaid.Data4Sql.Setup.GetClientName(Con)

@@ -8,7 +8,7 @@ DROP TABLE IF EXISTS InternalPODetail, InternalPOHeader, Options, Setup, Stores 
 CREATE TABLE Stores (
     StoreCode integer PRIMARY KEY,
     StoreName varchar(100) NOT NULL,
-    StoreBrandName varchar(100) NOT NULL DEFAULT '',
+    StoreBrandName varchar(100) DEFAULT '',
     Address1 varchar(100) NOT NULL DEFAULT '',
     Address2 varchar(100) NOT NULL DEFAULT '',
     Address3 varchar(100) NOT NULL DEFAULT '',
@@ -108,7 +108,7 @@ CREATE OR REPLACE FUNCTION ssp_IndentCopyDetailXML(gDate text, gSeries text, gNu
       AND l.TransactionNumber = gNumber AND h.IsPending = ssp_IndentCopyDetailXML.IsPending
 $$;
 
--- A store as <StoreDetails><Store …/></StoreDetails>, every attribute present.
+-- A store as <StoreDetails><Store …/></StoreDetails>; a NULL brand name leaves its attribute out.
 CREATE OR REPLACE FUNCTION ssp_GetStoreDetails4PrintOut(StoreCode integer) RETURNS xml LANGUAGE sql STABLE AS $$
     SELECT xmlelement(name "StoreDetails", xmlagg(xmlelement(name "Store", xmlattributes(
         s.StoreName AS "StoreName", s.StoreBrandName AS "StoreBrandName", s.Address1 AS "Address1",

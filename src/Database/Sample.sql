@@ -1,5 +1,5 @@
--- Sample data: a sender store, its warehouse, the client's setup row, and one internal purchase
--- order (store 1, 2026-12-01, IP 125) of five items over two HSN codes and two tax rates.
+-- Sample data: a sender store, its warehouse (with no brand name), the client's setup row, and one
+-- internal purchase order (store 1, 2026-12-01, IP 125) of five items over two HSN codes and two tax rates.
 
 INSERT INTO Stores (StoreCode, StoreName, StoreBrandName, Address1, Address2, CityName, Pincode, LandLine,
     GSTNumber, CIN, Email, StateName, GSTStateCode, State, PANNumber, ContactPerson, CPEmailID, CPMobile, Precision)
@@ -7,7 +7,7 @@ VALUES
     (1, 'Indiranagar Store', 'Vik Fashions', '12, 100 Feet Road', 'Indiranagar', 'Bengaluru', '560038', '080-25201234',
      '29ABCDE1234F1Z5', 'U52100KA2015PTC081234', 'indiranagar@example.com', 'Karnataka', '29', '29', 'ABCDE1234F',
      'Asha Rao', 'asha@example.com', '9800000001', 2),
-    (2, 'Central Warehouse', '', 'Plot 7, KIADB Industrial Area', 'Hoskote', 'Bengaluru Rural', '562114', '',
+    (2, 'Central Warehouse', NULL, 'Plot 7, KIADB Industrial Area', 'Hoskote', 'Bengaluru Rural', '562114', '',
      '29ABCDE1234F2Z4', '', 'warehouse@example.com', 'Karnataka', '29', '29', 'ABCDE1234F',
      'Ravi Kumar', 'ravi@example.com', '9800000002', 2);
 
