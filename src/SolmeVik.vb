@@ -294,7 +294,7 @@ Public Class SolmeVik
 
             Dim dsHSN As New DataSet
             Fennoren.Web.Help.Helper.GetTaxBreakUpResult(Con, oParam4HSN4Sync, "SSP_GetTaxBreakUp4Transaction", True, Nothing, dsHSN, Nothing, Nothing)
-            Dim EffectiveTaxPer As Double = 0
+            Dim TaxAmount As Double = 0
             Dim GrossAmount As Double = 0
             ' Amounts are formatted to the store precision before they are summed. The totals
             ' therefore add the printed, rounded values, so the footer matches the sum of the
@@ -304,9 +304,8 @@ Public Class SolmeVik
                 dRow("TaxAmount") = Format(Val(dRow("TaxAmount")), FormatFnc)
                 dRow("GrossAmount") = Format(Val(dRow("GrossAmount")), FormatFnc)
                 GrossAmount += CDbl(dRow("GrossAmount"))
-                ' This variable adds up TaxAmount, not percentages. It is printed as the total tax
-                ' and, in words, on the summary.
-                EffectiveTaxPer += CDbl(dRow("TaxAmount"))
+                ' The total tax is printed on the summary, in figures and in words.
+                TaxAmount += CDbl(dRow("TaxAmount"))
             Next
             ' Commits the rewritten, formatted values, so the bound cells show them as they now
             ' stand. EffectiveTaxPer now carries a trailing "%" and must not be formatted again.
@@ -323,12 +322,12 @@ Public Class SolmeVik
             RElvezaXtraIPSub.cellAmount.DataBindings.Add("Text", dsHSN, "HSNDetail.TaxAmount")
 
             RElvezaXtraIPSub.cellTotTaxable.Text = Format(GrossAmount, FormatFnc)
-            RElvezaXtraIPSub.cellTAmount.Text = Format(EffectiveTaxPer, FormatFnc)
-            RElvezaXtraIPSub.cellTotRAmount.Text = Format(EffectiveTaxPer, FormatFnc)
+            RElvezaXtraIPSub.cellTAmount.Text = Format(TaxAmount, FormatFnc)
+            RElvezaXtraIPSub.cellTotRAmount.Text = Format(TaxAmount, FormatFnc)
 
             ' The summary shows the total tax in words, while the main report shows the header
             ' TotalAmount in words.
-            RElvezaXtraIPSub.lblAmtInWords.Text = Fennoren.Web.Help.Helper.AmountInWords(EffectiveTaxPer)
+            RElvezaXtraIPSub.lblAmtInWords.Text = Fennoren.Web.Help.Helper.AmountInWords(TaxAmount)
 
             Dim TaxType As Integer
             TaxType = dsHeader.Tables(0).Rows(0)("TaxType")
@@ -361,17 +360,17 @@ Public Class SolmeVik
                 dRow("TotalPrice") = Format(CDbl(dRow("TotalPrice")), FormatFnc)
             Next
 
-            Dim iItemCount As Integer = 0
+            Dim iHSNCount As Integer = 0
             If dsHSN.Tables(0).Rows.Count > 0 Then
-                iItemCount = dsHSN.Tables(0).Rows.Count
+                iHSNCount = dsHSN.Tables(0).Rows.Count
             End If
 
             ' Blank rows pad the item grid so that item rows plus tax summary rows come to 10. For
             ' example, 4 items and 3 HSN rows give 7, so rows 8 to 10 are added, and the grid ends
             ' with 7 rows. Nothing is added when there are no items or when the sum is already
             ' over 10.
-            If dsdetail.Tables(0).Rows.Count > 0 AndAlso dsdetail.Tables(0).Rows.Count + iItemCount <= 10 Then
-                For i As Integer = dsdetail.Tables(0).Rows.Count + iItemCount + 1 To 10
+            If dsdetail.Tables(0).Rows.Count > 0 AndAlso dsdetail.Tables(0).Rows.Count + iHSNCount <= 10 Then
+                For i As Integer = dsdetail.Tables(0).Rows.Count + iHSNCount + 1 To 10
                     ' Rows added with no values hold only column defaults, so their bound cells
                     ' print empty.
                     dsdetail.Tables(0).Rows.Add()
