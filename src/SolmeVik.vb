@@ -36,9 +36,7 @@ Public Class SolmeVik
             ' The connection is opened only when it is not already open. Finally closes it on
             ' every exit.
             If Con.State <> ConnectionState.Open Then Con.Open()
-            Dim sFormatDate As String
             ' The date is passed to every later lookup as a yyyy-MM-dd string through m_date.
-            sFormatDate = Format(m_IPODate, "yyyy-MM-dd")
             m_date = Format(m_IPODate, "yyyy-MM-dd")
 
             Dim FromStore As New Shopaid.Data4Sql.Store("StoreCode=" & m_StoreCode, Con)
@@ -425,8 +423,7 @@ Public Class SolmeVik
             ' the row width; change them together.
             For i As Integer = 0 To dt.Rows.Count - 1 Step 1
                 Dim dr As DataRow = dt.Rows(i)
-                Dim k As Integer = i + 1
-                If k = 1 Then
+                If i = 0 Then
                     If dr("Description") <> "" Then
                         RElvezaXtraIP.lblDTax.Text = dr("Description")
                     Else
