@@ -287,7 +287,7 @@ Public Class SolmeVik
             oParam4HSN4Sync.Add("StoreCode", m_StoreCode)
             oParam4HSN4Sync.Add("TerminalNumber", m_TerminalNumber)
             oParam4HSN4Sync.Add("Mode", 4)
-            oParam4HSN4Sync.Add("TransID", 61)
+            oParam4HSN4Sync.Add("TransID", iRefCode)
 
 
             Dim dsHSN As New DataSet
@@ -404,7 +404,7 @@ Public Class SolmeVik
             oParam4HSN4Sync2.Add("TransNumber", m_IPONumber)
             oParam4HSN4Sync2.Add("StoreCode", m_StoreCode)
             oParam4HSN4Sync2.Add("TerminalNumber", m_TerminalNumber)
-            oParam4HSN4Sync2.Add("TransID", 61)
+            oParam4HSN4Sync2.Add("TransID", iRefCode)
 
             Dim ds4HSN2 As New DataSet
             ' This second breakup is called without the Mode entry and feeds the tax lines on the
